@@ -10,6 +10,9 @@ Partial Public Class Form1
         Dim chip As New sChip, chipsModel, chipsManufacturer, chipsType, chipsIdentifier, chipsSize, chipsPages As System.Xml.XmlNodeList
         Dim folderGuid As System.Guid = Guid.NewGuid()
         Me.Text = ProgTitle & projectName
+        ' The report renders with fonts that some systems lack; the package's fail-safe resolver
+        ' stands in for them.
+        PdfSharp.Fonts.GlobalFontSettings.FallbackFontResolver = New PdfSharp.Snippets.Font.FailsafeFontResolver()
 
         Call btSerialPortRescan_Click(sender, e)
 

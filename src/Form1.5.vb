@@ -1,4 +1,5 @@
 Imports System.IO
+Imports IO = System.IO
 Imports Ionic.Zip
 Imports MigraDoc.DocumentObjectModel
 Imports MigraDoc.DocumentObjectModel.Tables
@@ -720,8 +721,7 @@ Partial Public Class Form1
             End If
         End If
 
-        ' False selects non-Unicode text encoding for the rendered PDF.
-        Dim renderer As PdfDocumentRenderer = New PdfDocumentRenderer(False, PdfSharp.Pdf.PdfFontEmbedding.Default)
+        Dim renderer As PdfDocumentRenderer = New PdfDocumentRenderer()
         ' CMYK output is set before the document is given to the renderer, so it applies to the
         ' whole render.
         document.UseCmykColor = True

@@ -1,8 +1,6 @@
 Imports System.IO
 Imports System.IO.Ports
 Imports Ionic.Zip
-Imports MigraDoc
-Imports MigraDoc.DocumentObjectModel
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
