@@ -16,15 +16,25 @@ Friend Module Ui
         Return main
     End Function
 
+    ''' <summary>Selects the chip as the user does in the Target Device list.</summary>
+    Function StartWith(ByVal chip As String) As Form1
+        Dim main = Start()
+        main.cbDevices.SelectedItem = chip
+        Return main
+    End Function
+
     ''' <summary>Clicks the button; each answer is given the next modal dialog that opens.</summary>
     Sub Click(ByVal button As Button, ByVal ParamArray answers() As Action(Of Form))
         Dim pending As New Queue(Of Action(Of Form))(answers)
         Dim failure As Exception = Nothing
+        Dim answered As Form = Nothing
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
-                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso f.DialogResult = DialogResult.None)
+                If answered IsNot Nothing AndAlso answered.Visible Then Return
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                 If dialog Is Nothing Or pending.Count = 0 Then Return
+                answered = dialog
                 Try
                     pending.Dequeue()(dialog)
                 Catch ex As Exception
@@ -45,6 +55,14 @@ Friend Module Ui
         Return Sub(dialog) Controls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = text).PerformClick()
     End Function
 
+    ''' <summary>Checks that the message box says this, then presses the button.</summary>
+    Function Message(ByVal text As String, ByVal button As String) As Action(Of Form)
+        Return Sub(dialog)
+                   Assert.Contains(text, CStr(dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog)))
+                   Press(button)(dialog)
+               End Sub
+    End Function
+
     ''' <summary>Types the path into a file dialog and accepts it.</summary>
     Function Choose(ByVal path As String) As Action(Of Form)
         Return Sub(dialog)
@@ -57,8 +75,50 @@ Friend Module Ui
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Controls(c)))
     End Function
 
+    ''' <summary>The main window's private working folder.</summary>
     Function TempFolder(ByVal main As Form1) As String
         Return CStr(GetType(Form1).GetField("tempPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main))
+    End Function
+
+    ''' <summary>The working file of item n, e.g. 0000000000000002.res.</summary>
+    Function Item(ByVal main As Form1, ByVal n As Integer, ByVal ending As String) As String
+        Return Path.Combine(TempFolder(main), n.ToString("0000000000000000") & ending)
+    End Function
+
+    ''' <summary>A new file in a fresh folder of the test's own.</summary>
+    Function NewFile(ByVal name As String, ByVal data() As Byte) As String
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Directory.CreateDirectory(folder)
+        Dim file = Path.Combine(folder, name)
+        IO.File.WriteAllBytes(file, data)
+        Return file
+    End Function
+
+    Function NewText(ByVal name As String, ByVal ParamArray lines() As String) As String
+        Return NewFile(name, Text.Encoding.ASCII.GetBytes(String.Join(vbCrLf, lines) & vbCrLf))
+    End Function
+
+    ''' <summary>A PNG of the given size whose pixels come from the function.</summary>
+    Function NewPicture(ByVal width As Integer, ByVal height As Integer, ByVal pixel As Func(Of Integer, Integer, Color)) As String
+        Dim file = NewFile("picture.png", {})
+        Using bmp As New Bitmap(width, height)
+            For y = 0 To height - 1
+                For x = 0 To width - 1
+                    bmp.SetPixel(x, y, pixel(x, y))
+                Next
+            Next
+            bmp.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>Black where x + 2y is a multiple of 3: no row or band repeats another.</summary>
+    Function Pattern(ByVal x As Integer, ByVal y As Integer) As Color
+        Return If((x + 2 * y) Mod 3 = 0, Color.Black, Color.White)
+    End Function
+
+    Function Cell(ByVal main As Form1, ByVal row As Integer, ByVal column As String) As String
+        Return CStr(main.gvFileList.Rows(row).Cells(column).Value)
     End Function
 
 End Module
