@@ -153,7 +153,7 @@ Public Class FileListTests
     Sub DeleteAllAfterYesEmptiesListAndStartsAfresh()
         Dim main = Ui.StartWith("W25Q16")
         Ui.Click(main.btAddBinary, Ui.Choose(Ui.NewFile("a.bin", {1})))
-        Ui.Click(main.btSave, Ui.Choose(Path.Combine(Path.GetDirectoryName(Ui.NewFile("x", {})), "Demo.fup")))
+        Ui.Click(main.btSave, Ui.Choose(Path.Combine(Ui.NewFolder(), "Demo.fup")))
         Dim folder = Ui.TempFolder(main)
 
         Ui.Click(main.btDeleteAll, Ui.Message("Are you sure?", "No"))

@@ -10,6 +10,10 @@ Friend Module Ui
 
     Function Start() As Form1
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        ' A window that a failed test left open is closed, so each test starts afresh.
+        For Each window In Application.OpenForms.OfType(Of Form1)().ToArray()
+            window.Close()
+        Next
         Dim main As Form1 = FlashUploader.My.MyProject.Forms.Form1
         main.Show()
         Application.DoEvents()
@@ -28,17 +32,21 @@ Friend Module Ui
         Dim pending As New Queue(Of Action(Of Form))(answers)
         Dim failure As Exception = Nothing
         Dim answered As Form = Nothing
+        Dim seen As Form = Nothing
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
                 If answered IsNot Nothing AndAlso answered.Visible Then Return
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                ' A dialog is answered once it has stood a whole tick, when it has finished opening.
+                If dialog IsNot seen Then seen = dialog : Return
                 If dialog Is Nothing Or pending.Count = 0 Then Return
                 answered = dialog
+                seen = Nothing
                 Try
                     pending.Dequeue()(dialog)
                 Catch ex As Exception
-                    failure = ex
+                    failure = New Exception("Answering '" & dialog.Text & "': " & ex.Message, ex)
                     dialog.DialogResult = DialogResult.Cancel
                 End Try
             End Sub
@@ -85,11 +93,13 @@ Friend Module Ui
         Return Path.Combine(TempFolder(main), n.ToString("0000000000000000") & ending)
     End Function
 
-    ''' <summary>A new file in a fresh folder of the test's own.</summary>
+    ''' <summary>A fresh folder of the test's own.</summary>
+    Function NewFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+    End Function
+
     Function NewFile(ByVal name As String, ByVal data() As Byte) As String
-        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-        Directory.CreateDirectory(folder)
-        Dim file = Path.Combine(folder, name)
+        Dim file = Path.Combine(NewFolder(), name)
         IO.File.WriteAllBytes(file, data)
         Return file
     End Function
@@ -115,6 +125,11 @@ Friend Module Ui
     ''' <summary>Black where x + 2y is a multiple of 3: no row or band repeats another.</summary>
     Function Pattern(ByVal x As Integer, ByVal y As Integer) As Color
         Return If((x + 2 * y) Mod 3 = 0, Color.Black, Color.White)
+    End Function
+
+    ''' <summary>The pages of an SFD dump: the Base64 lines after the last page index.</summary>
+    Function SfdPages(ByVal file As String) As Byte()()
+        Return IO.File.ReadAllLines(file).Skip(5).Select(Function(line) Convert.FromBase64String(line)).ToArray()
     End Function
 
     Function Cell(ByVal main As Form1, ByVal row As Integer, ByVal column As String) As String
