@@ -250,6 +250,7 @@ Partial Public Class Form1
                                 btConnect.Text = "Disconnect"
                                 btConnect.Enabled = True
                                 btUpload.Enabled = True
+                                connected = True
                             Else
                                 tbOutput.Items.Add("Target chip is larger than the connected chip... Disconnecting")
                                 Me.Update()
