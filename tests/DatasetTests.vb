@@ -93,12 +93,7 @@ Public Class DatasetTests
     <Fact>
     Sub ListOfContentsAsksProjectNameAndWritesPdfWithChosenSections()
         Dim main = Ui.StartWith("W25Q16")
-        Ui.Click(main.btAddText, Ui.Choose(Ui.NewText("notes.txt", "Hello flash")), Ui.Press("OK"))
-        Ui.Click(main.btAddTextResource, Ui.Choose(Ui.NewText("strings.txt", "alpha", "beta")), Ui.Press("OK"))
-        Ui.Click(main.btAddImageRGB, Ui.Choose(Ui.NewPicture(2, 1, Function(x, y) Color.Red)))
-        Ui.Click(main.btAddImageMono, Ui.Choose(Ui.NewPicture(3, 9, AddressOf Ui.Pattern)))
-        main.cbTarget.SelectedItem = "Other"
-        Ui.Click(main.btAddImageMono, Ui.Choose(Ui.NewPicture(3, 9, AddressOf Ui.Pattern)))
+        Ui.AddOneOfEachKind(main)
         Dim target = Path.Combine(Ui.NewFolder(), "report.pdf")
         Ui.Click(main.btContent,
                  Sub(dialog)
@@ -114,7 +109,7 @@ Public Class DatasetTests
         Assert.Equal("FlashUploader v1.0 - Flash Demo", main.Text)
         Dim text = Run("pdftotext", "-layout """ & target & """ -")
         For Each expected In {"FlashUploader - Flash Demo", "notes.txt", "strings.txt", "Image (Color)", "Page 1",
-                              "Contents of text file(s)", "Hello flash", "Contents of text resource file(s)", "beta",
+                              "Contents of text file(s)", "Hello", "Contents of text resource file(s)", "two",
                               "Color images", "Monochrome images (for use on color displays)", "Monochrome images (for use on monochrome displays)"}
             Assert.Contains(expected, text)
         Next

@@ -101,13 +101,7 @@ Public Class FileListTests
     <Fact>
     Sub SelectingRowsPreviewsTextStringsAndEveryImageLayout()
         Dim main = Ui.StartWith("W25Q16")
-        Ui.Click(main.btAddText, Ui.Choose(Ui.NewText("notes.txt", "Hello")), Ui.Press("OK"))
-        Ui.Click(main.btAddTextResource, Ui.Choose(Ui.NewText("strings.txt", "one", "two")), Ui.Press("OK"))
-        Ui.Click(main.btAddImageRGB, Ui.Choose(Ui.NewPicture(2, 1, Function(x, y) If(x = 0, Color.Red, Color.Blue))))
-        Dim picture = Ui.NewPicture(3, 9, AddressOf Ui.Pattern)
-        Ui.Click(main.btAddImageMono, Ui.Choose(picture))
-        main.cbTarget.SelectedItem = "Other"
-        Ui.Click(main.btAddImageMono, Ui.Choose(picture))
+        Ui.AddOneOfEachKind(main)
 
         main.gvFileList.CurrentCell = main.gvFileList.Rows(0).Cells(0)
         Assert.True(main.tbPreview.Visible)

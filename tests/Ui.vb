@@ -122,6 +122,17 @@ Friend Module Ui
         Return file
     End Function
 
+    ''' <summary>Adds a text, a text resource, a colour image and a mono image for each display.</summary>
+    Sub AddOneOfEachKind(ByVal main As Form1)
+        Click(main.btAddText, Choose(NewText("notes.txt", "Hello")), Press("OK"))
+        Click(main.btAddTextResource, Choose(NewText("strings.txt", "one", "two")), Press("OK"))
+        Click(main.btAddImageRGB, Choose(NewPicture(2, 1, Function(x, y) If(x = 0, Color.Red, Color.Blue))))
+        Dim picture = NewPicture(3, 9, AddressOf Pattern)
+        Click(main.btAddImageMono, Choose(picture))
+        main.cbTarget.SelectedItem = "Other"
+        Click(main.btAddImageMono, Choose(picture))
+    End Sub
+
     ''' <summary>Black where x + 2y is a multiple of 3: no row or band repeats another.</summary>
     Function Pattern(ByVal x As Integer, ByVal y As Integer) As Color
         Return If((x + 2 * y) Mod 3 = 0, Color.Black, Color.White)
