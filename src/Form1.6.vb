@@ -49,8 +49,8 @@ Partial Public Class Form1
 
             btDeleteSelected.Enabled = True
 
-            ' The selection is expected to hold a single row, so only row 0 is used. Mono selects a
-            ' first row before Rows.Add has filled its cells; such a row has nothing to preview yet.
+            ' The selection is expected to hold a single row, so only row 0 is used.
+            ' Mono selects a first row before Rows.Add has filled its cells: nothing to preview yet.
             If cbPreview.Checked AndAlso gvFileList.SelectedRows(0).Cells("ID").Value IsNot Nothing Then
                 Dim pID As String
                 pID = gvFileList.Rows(gvFileList.SelectedRows(0).Index).Cells.Item("ID").Value
