@@ -40,10 +40,11 @@ Friend Module Ui
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                 ' A dialog is answered once it has stood a whole tick, when it has finished opening.
                 If dialog IsNot seen Then seen = dialog : Return
-                If dialog Is Nothing Or pending.Count = 0 Then Return
+                If dialog Is Nothing Then Return
                 answered = dialog
                 seen = Nothing
                 Try
+                    If pending.Count = 0 Then Throw New InvalidOperationException("no answer was planned")
                     pending.Dequeue()(dialog)
                 Catch ex As Exception
                     failure = New Exception("Answering '" & dialog.Text & "': " & ex.Message, ex)
