@@ -319,7 +319,9 @@ Partial Public Class Form1
         Dim fileending As String = ""
 
         ' Delete entry in GUI
+        usedPages -= gvFileList.SelectedRows(0).Cells("Pages").Value
         gvFileList.Rows.Remove(gvFileList.SelectedRows(0))
+        updateFreeSpace()
 
         ' Remove file in TEMP and renumber file
         Select Case currType

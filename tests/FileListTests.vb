@@ -140,6 +140,7 @@ Public Class FileListTests
         Assert.Equal(New Byte() {10}, File.ReadAllBytes(Ui.Item(main, 0, ".bin")))
         Assert.Equal(New Byte() {30}, File.ReadAllBytes(Ui.Item(main, 1, ".bin")))
         Assert.False(File.Exists(Ui.Item(main, 2, ".bin")))
+        Assert.Equal("8158 Pages (99.58%)", main.lbFreeSpace.Text)
         main.Close()
     End Sub
 
