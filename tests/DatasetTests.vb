@@ -95,11 +95,7 @@ Public Class DatasetTests
         Dim main = Ui.StartWith("W25Q16")
         Ui.AddOneOfEachKind(main)
         Dim target = Path.Combine(Ui.NewFolder(), "report.pdf")
-        Ui.Click(main.btContent,
-                 Sub(dialog)
-                     CType(dialog, GenerateDialog).cbAutoOpen.Checked = False
-                     Ui.Press("Generate")(dialog)
-                 End Sub,
+        Ui.Click(main.btContent, Ui.Press("Generate"),
                  Sub(dialog)
                      Ui.Controls(dialog).OfType(Of TextBox)().First().Text = "Flash Demo"
                      Ui.Press("OK")(dialog)
@@ -119,11 +115,13 @@ Public Class DatasetTests
     End Sub
 
     Private Shared Function Run(ByVal program As String, ByVal arguments As String) As String
-        Using tool = Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim output = tool.StandardOutput.ReadToEnd()
-            tool.WaitForExit()
-            Return output
-        End Using
+        ' The program's stand-in for Process (stubs/) hides the framework's from this assembly too.
+        Dim start = GetType(ProcessStartInfo).Assembly.GetType("System.Diagnostics.Process").GetMethod("Start", {GetType(ProcessStartInfo)})
+        Dim tool As Object = start.Invoke(Nothing, {New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}})
+        Dim output As String = tool.StandardOutput.ReadToEnd()
+        tool.WaitForExit()
+        tool.Dispose()
+        Return output
     End Function
 
 End Class
