@@ -89,9 +89,10 @@ Partial Public Class Form1
                 TargetDevice.Pages = arrItem.Pages
             End If
         Next
-        ' Selecting a device resets the used-page count to zero. Adding a file disables cbDevices,
-        ' so the user cannot reselect while the list is in use.
-        usedPages = 0
+        ' Selecting a device with an empty list resets the used-page count to zero. Adding a file
+        ' disables cbDevices, so only the program reselects while the list is in use (the connected
+        ' chip replacing the target), and the listed files keep their pages.
+        If gvFileList.RowCount = 0 Then usedPages = 0
         lbDevice.Text = TargetDevice.Model
         lbManufacturer.Text = TargetDevice.Manufacturer
         lbType.Text = TargetDevice.Type
@@ -215,6 +216,8 @@ Partial Public Class Form1
                         Me.Update()
                     Loop
 
+                    ' The chip of an earlier connection does not stand for this one.
+                    connectedChip = New sChip With {.Model = "", .Manufacturer = "", .Type = "", .Identifier = "", .Size = 0, .Pages = 0}
                     If Counter = 50 Then
                         connectedChip.Model = "<UNSUPPORTED>"
 
@@ -249,7 +252,7 @@ Partial Public Class Form1
                                 MsgBox("Target device has been auto-adjusted to the connected device", MsgBoxStyle.Information)
                                 btConnect.Text = "Disconnect"
                                 btConnect.Enabled = True
-                                btUpload.Enabled = True
+                                If gvFileList.RowCount <> 0 Then btUpload.Enabled = True
                                 connected = True
                             Else
                                 tbOutput.Items.Add("Target chip is larger than the connected chip... Disconnecting")
@@ -413,7 +416,8 @@ Partial Public Class Form1
             FileReader.Close()
 
             hexcounter = gvFileList.RowCount.ToString
-            pages = (currentdatasize) / 256
+            ' Whole pages for the count, the offset/length table and the strings, rounded up.
+            pages = Math.Ceiling(((linesfound * 2) * 2 + 2 + currentdatasize) / 256)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
                 TextDialog.TextBox.Text = ""
                 TextDialog.TextBox.AppendText("Number of lines found: " + linesfound.ToString + vbCrLf)

@@ -211,9 +211,6 @@ Partial Public Class Form1
                 ' Extra holds "width,height" of the converted picture, e.g. "128,64".
                 str(7) = M.Width.ToString() & "," & M.Height.ToString()
 
-                ' Free resources
-                M.Dispose()
-
 
                 ' Finalize
                 gvFileList.Rows.Add(str)
@@ -233,6 +230,9 @@ Partial Public Class Form1
                 Application.DoEvents()
                 ' Keeps the finished conversion visible for a second before the form is hidden.
                 Threading.Thread.Sleep(1000)
+
+                ' Free resources, once the converter no longer paints the picture
+                M.Dispose()
 
             Else
                 MsgBox("Not enough space left for this file!", 0 & 48, "Error")
@@ -491,9 +491,8 @@ Partial Public Class Form1
         ' Load project
 
         ' Really remove current set?
-        If gvFileList.SelectedRows.Count > 0 Then
-            ' The prompt appears only when a row is selected. Otherwise the current list is
-            ' replaced without asking.
+        If gvFileList.RowCount > 0 Then
+            ' The prompt appears whenever the list holds rows, selected or not.
             If MsgBox("This will delete the current dataset." & vbNewLine & vbNewLine & "Are you sure?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Delete current dataset?") = MsgBoxResult.No Then Exit Sub
         End If
 
@@ -554,6 +553,10 @@ Partial Public Class Form1
             If connected Then
                 If connectedChip.Size < projSize Then
                     MsgBox("The connected chip is not large enough for the selected DataSet!", MsgBoxStyle.Information, "Ooops!")
+                    ' The extracted files and index go again, so the working folder matches the
+                    ' empty list.
+                    IO.Directory.Delete(tempPath, True)
+                    IO.Directory.CreateDirectory(tempPath)
                     Exit Sub
                 End If
             Else

@@ -169,6 +169,8 @@ Partial Public Class Form1
                             pbPreview.SizeMode = PictureBoxSizeMode.Zoom
                         End If
 
+                        ' The picture of the previous preview is released before it is replaced.
+                        If pbPreview.Image IsNot Nothing Then pbPreview.Image.Dispose()
                         pbPreview.Image = newImage
 
                         input.Close()
@@ -240,6 +242,7 @@ Partial Public Class Form1
                             pbPreview.SizeMode = PictureBoxSizeMode.Zoom
                         End If
 
+                        If pbPreview.Image IsNot Nothing Then pbPreview.Image.Dispose()
                         pbPreview.Image = newImage
 
                         input.Close()
@@ -314,6 +317,7 @@ Partial Public Class Form1
                             pbPreview.SizeMode = PictureBoxSizeMode.Zoom
                         End If
 
+                        If pbPreview.Image IsNot Nothing Then pbPreview.Image.Dispose()
                         pbPreview.Image = newImage
 
                         input.Close()

@@ -75,8 +75,9 @@ Partial Public Class Form1
 
                 'Page username notes field
 
-                For i As Integer = 0 To row.Cells("Usernote").Value.ToString.Length - 1 Step 1
+                For i As Integer = 0 To Math.Min(row.Cells("Usernote").Value.ToString.Length, 16) - 1 Step 1
                     ' The note starts at entry offset 16, one byte per character from Asc.
+                    ' Only its first 16 characters fit in the entry.
                     tagHeaders(ptr + 16 + i) = Asc(row.Cells("Usernote").Value.ToString.Substring(i, 1))
                 Next
 
@@ -240,12 +241,14 @@ Partial Public Class Form1
                             Next
                         End If
                         If uploadPage(currPageWrite) = False Then
+                            fs.Close()
                             Return
                         End If
                         uploadForm.Refresh()
 
                         If verifyAfterUpload = True Then
                             If verifyPage(currPageWrite) = False Then
+                                fs.Close()
                                 Return
                             End If
                         End If
@@ -321,8 +324,8 @@ Partial Public Class Form1
             uploadForm.pbUpload.Image = My.Resources.cross
             uploadForm.pbVerify.Image = My.Resources.cross
             uploadForm.pbDone.Image = My.Resources.cross
-            uploadForm.lbErase.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
-            uploadForm.lbErase.Refresh()
+            uploadForm.lbUpload.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
+            uploadForm.lbUpload.Refresh()
             uploadForm.btOK.Enabled = True
             Return False
         End If
@@ -346,8 +349,8 @@ Partial Public Class Form1
                 uploadForm.pbUpload.Image = My.Resources.cross
                 uploadForm.pbVerify.Image = My.Resources.cross
                 uploadForm.pbDone.Image = My.Resources.cross
-                uploadForm.lbErase.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
-                uploadForm.lbErase.Refresh()
+                uploadForm.lbUpload.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
+                uploadForm.lbUpload.Refresh()
                 uploadForm.btOK.Enabled = True
                 Return False
             End If
@@ -370,8 +373,8 @@ Partial Public Class Form1
             uploadForm.pbUpload.Image = My.Resources.cross
             uploadForm.pbVerify.Image = My.Resources.cross
             uploadForm.pbDone.Image = My.Resources.cross
-            uploadForm.lbErase.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
-            uploadForm.lbErase.Refresh()
+            uploadForm.lbUpload.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
+            uploadForm.lbUpload.Refresh()
             uploadForm.btOK.Enabled = True
             Return False
         End If
@@ -379,8 +382,8 @@ Partial Public Class Form1
             uploadForm.pbUpload.Image = My.Resources.cross
             uploadForm.pbVerify.Image = My.Resources.cross
             uploadForm.pbDone.Image = My.Resources.cross
-            uploadForm.lbErase.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
-            uploadForm.lbErase.Refresh()
+            uploadForm.lbUpload.Font = New Font(uploadForm.lbUpload.Font, uploadForm.lbUpload.Font.Strikeout And (Not FontStyle.Bold))
+            uploadForm.lbUpload.Refresh()
             uploadForm.btOK.Enabled = True
             Return False
         End If

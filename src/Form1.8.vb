@@ -48,8 +48,8 @@ Partial Public Class Form1
         If ((New String(buffer) <> RESPONSE_ACK) Or (temp = 500)) Then
             uploadForm.pbVerify.Image = My.Resources.cross
             uploadForm.pbDone.Image = My.Resources.cross
-            uploadForm.lbErase.Font = New Font(uploadForm.lbVerify.Font, uploadForm.lbVerify.Font.Strikeout And Not FontStyle.Bold)
-            uploadForm.lbErase.Refresh()
+            uploadForm.lbVerify.Font = New Font(uploadForm.lbVerify.Font, uploadForm.lbVerify.Font.Strikeout And Not FontStyle.Bold)
+            uploadForm.lbVerify.Refresh()
             uploadForm.btOK.Enabled = True
             Return False
         End If
@@ -70,8 +70,8 @@ Partial Public Class Form1
         If ((buffer.Length <> 344) Or (temp = 500)) Then
             uploadForm.pbVerify.Image = My.Resources.cross
             uploadForm.pbDone.Image = My.Resources.cross
-            uploadForm.lbErase.Font = New Font(uploadForm.lbVerify.Font, uploadForm.lbVerify.Font.Strikeout And Not FontStyle.Bold)
-            uploadForm.lbErase.Refresh()
+            uploadForm.lbVerify.Font = New Font(uploadForm.lbVerify.Font, uploadForm.lbVerify.Font.Strikeout And Not FontStyle.Bold)
+            uploadForm.lbVerify.Refresh()
             uploadForm.btOK.Enabled = True
             Return False
         End If
@@ -81,8 +81,8 @@ Partial Public Class Form1
             If (pageBuffer(temp2) <> dataArray(temp2)) Then
                 uploadForm.pbVerify.Image = My.Resources.cross
                 uploadForm.pbDone.Image = My.Resources.cross
-                uploadForm.lbErase.Font = New Font(uploadForm.lbVerify.Font, uploadForm.lbVerify.Font.Strikeout And Not FontStyle.Bold)
-                uploadForm.lbErase.Refresh()
+                uploadForm.lbVerify.Font = New Font(uploadForm.lbVerify.Font, uploadForm.lbVerify.Font.Strikeout And Not FontStyle.Bold)
+                uploadForm.lbVerify.Refresh()
                 uploadForm.btOK.Enabled = True
                 Return False
             End If
@@ -163,9 +163,9 @@ Partial Public Class Form1
                 pageData(cursor + 5) = (FileSize And &HFF0000) >> 16
                 pageData(cursor + 6) = (FileSize And &HFF00) >> 8
                 pageData(cursor + 7) = (FileSize And &HFF)
-                ' Usernote starts at byte 16 and must fit in 16 characters to stay inside its
+                ' Usernote starts at byte 16, and only its first 16 characters fit inside its
                 ' entry.
-                For i = 0 To DOR.Cells.Item("Usernote").Value.ToString.Length - 1
+                For i = 0 To Math.Min(DOR.Cells.Item("Usernote").Value.ToString.Length, 16) - 1
                     pageData(cursor + i + 16) = Asc(DOR.Cells.Item("Usernote").Value.ToString.Substring(i, 1))
                 Next i
                 Select Case CInt(DOR.Cells.Item("TypeNum").Value)
@@ -259,6 +259,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub COMport_ErrorReceived(sender As System.Object, e As System.IO.Ports.SerialErrorReceivedEventArgs) Handles COMport.ErrorReceived
-        MsgBox("COM ERROR!" + e.GetType.ToString)
+        MsgBox("COM ERROR!" + e.EventType.ToString)
     End Sub
 End Class

@@ -15,8 +15,13 @@ Namespace Global.System.IO.Ports
         Inherits EventArgs
     End Class
 
+    Public Enum SerialError
+        RXOver = 1
+    End Enum
+
     Public Class SerialErrorReceivedEventArgs
         Inherits EventArgs
+        Public Property EventType As SerialError
     End Class
 
     Public Class SerialPort
@@ -111,7 +116,7 @@ Namespace Global.System.IO.Ports
                     waiting = received.Count
                 End SyncLock
                 If waiting > 4096 Then
-                    RaiseEvent ErrorReceived(Me, New SerialErrorReceivedEventArgs())
+                    RaiseEvent ErrorReceived(Me, New SerialErrorReceivedEventArgs() With {.EventType = SerialError.RXOver})
                 ElseIf waiting >= ReceivedBytesThreshold Then
                     RaiseEvent DataReceived(Me, New SerialDataReceivedEventArgs())
                 End If

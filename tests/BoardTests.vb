@@ -22,8 +22,10 @@ Public Class BoardTests
     <Fact>
     Sub ConnectAdjustsSmallerTargetRefusesLargerAndMarksUnknownChip()
         Dim main = Ui.StartWith("W25Q80")
+        Ui.Click(main.btAddBinary, Ui.Choose(Ui.NewFile("a.bin", New Byte(999) {})))
         Ui.Click(main.btConnect, Ui.Message("Target device has been auto-adjusted to the connected device", "OK"))
         Assert.Equal("W25Q16", main.cbDevices.SelectedItem)
+        Assert.Equal("8156 Pages (99.56%)", main.lbFreeSpace.Text)
         Assert.Equal("Disconnect", main.btConnect.Text)
         Ui.Click(main.btConnect)
 
@@ -55,6 +57,7 @@ Public Class BoardTests
         Ui.Click(main.btConnect, Ui.Press("OK"))
         Ui.Click(main.btLoad, Ui.Choose(target), Ui.Message("The connected chip is not large enough for the selected DataSet!", "OK"))
         Assert.Equal(0, main.gvFileList.RowCount)
+        Assert.Empty(Directory.GetFiles(Ui.TempFolder(main)))
         Assert.Equal("W25Q16", main.cbDevices.SelectedItem)
         main.Close()
     End Sub
@@ -68,7 +71,7 @@ Public Class BoardTests
             Ui.Click(main.btConnect)
             Ui.Click(main.btAddBinary, Ui.Choose(Ui.NewFile("a.bin", Enumerable.Range(0, 300).Select(Function(i) CByte(255 - i Mod 256)).ToArray())))
             Ui.Click(main.btAddTextResource, Ui.Choose(Ui.NewText("s.txt", "alpha", "be")), Ui.Press("OK"))
-            main.gvFileList.Rows(1).Cells("Usernote").Value = "strings"
+            main.gvFileList.Rows(1).Cells("Usernote").Value = "strings of the menu"
             Assert.True(main.btUpload.Enabled)
             Ui.Click(main.btUpload, Ui.Press("Upload"))
 

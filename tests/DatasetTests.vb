@@ -82,11 +82,14 @@ Public Class DatasetTests
         Ui.Click(main.btAddBinary, Ui.Choose(Ui.NewFile("a.bin", {1})))
         main.gvFileList.CurrentCell = main.gvFileList.Rows(0).Cells("Usernote")
         main.gvFileList.BeginEdit(True)
-        main.gvFileList.EditingControl.Text = "Boot logo"
+        main.gvFileList.EditingControl.Text = "Boot logo, version 2"
         main.gvFileList.EndEdit()
         Dim target = Path.Combine(Ui.NewFolder(), "note.sfd")
         Ui.Click(main.btSaveSFD, Ui.Choose(target))
-        Assert.Equal(Text.Encoding.ASCII.GetBytes("Boot logo").Concat({CByte(&HFF)}), Ui.SfdPages(target)(0).Skip(16).Take(10))
+        ' Only the first 16 characters fit; the next entry stays erased.
+        Dim header = Ui.SfdPages(target)(0)
+        Assert.Equal(Text.Encoding.ASCII.GetBytes("Boot logo, versi"), header.Skip(16).Take(16))
+        Assert.All(header.Skip(32), Sub(b) Assert.Equal(&HFF, b))
         main.Close()
     End Sub
 
