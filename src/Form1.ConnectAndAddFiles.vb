@@ -312,7 +312,7 @@ Partial Public Class Form1
                 ' Columns are index, type, pages, an empty field, file name, full path and type
                 ' code. Text uses "2", text resource "3" plus the line count, and colour image "4"
                 ' plus "width,height".
-                newRow = New String() {gvFileList.RowCount.ToString, "Binary", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, "1"}
+                newRow = New String() {gvFileList.RowCount.ToString, "Binary", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, FILETYPE_Binary.ToString}
                 gvFileList.Rows.Add(newRow)
                 usedPages += pages
                 cbDevices.Enabled = False
@@ -349,7 +349,7 @@ Partial Public Class Form1
                     'this is strange, but attempt to fix bug where the graphics card crashes
                     Application.DoEvents()
 
-                    newRow = New String() {gvFileList.RowCount.ToString, "Text", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, "2"}
+                    newRow = New String() {gvFileList.RowCount.ToString, "Text", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, FILETYPE_Text.ToString}
                     gvFileList.Rows.Add(newRow)
                     usedPages += pages
                     cbDevices.Enabled = False
@@ -450,7 +450,7 @@ Partial Public Class Form1
                     pages = Math.Ceiling(FileSize / 256)
                     'this is strange, but attempt to fix bug where the graphics card crashes
                     Application.DoEvents()
-                    newRow = New String() {gvFileList.RowCount.ToString, "Text Resource", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, "3", linesfound.ToString}
+                    newRow = New String() {gvFileList.RowCount.ToString, "Text Resource", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, FILETYPE_TextResource.ToString, linesfound.ToString}
                     gvFileList.Rows.Add(newRow)
                     usedPages += pages
                     cbDevices.Enabled = False
@@ -536,7 +536,7 @@ Partial Public Class Form1
                 bmp.UnlockBits(BmpData)
                 FileClose(ImageFile)
                 ' Width and height are read here, before the bitmap is disposed on the next line.
-                newRow = New String() {gvFileList.RowCount.ToString, "Image (Color)", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, "4", bmp.Width.ToString + "," + bmp.Height.ToString}
+                newRow = New String() {gvFileList.RowCount.ToString, "Image (Color)", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, FILETYPE_Image_RGB.ToString, bmp.Width.ToString + "," + bmp.Height.ToString}
                 bmp.Dispose()
                 gvFileList.Rows.Add(newRow)
                 usedPages += pages

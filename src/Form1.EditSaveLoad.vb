@@ -195,9 +195,9 @@ Partial Public Class Form1
                 ' TypeNum 5 marks the row layout and 6 the column layout. Deleting maps both back
                 ' to ".mono".
                 If cbTarget.SelectedIndex = 0 Then
-                    deviceName = "5"
+                    deviceName = FILETYPE_Image_Mono_for_TFT.ToString
                 Else
-                    deviceName = "6"
+                    deviceName = FILETYPE_Image_Mono.ToString
                 End If
 
                 Dim str(7) As String
@@ -325,15 +325,15 @@ Partial Public Class Form1
 
         ' Remove file in TEMP and renumber file
         Select Case currType
-            Case 1
+            Case FILETYPE_Binary
                 fileending = ".bin"
-            Case 2
+            Case FILETYPE_Text
                 fileending = ".txt"
-            Case 3
+            Case FILETYPE_TextResource
                 fileending = ".res"
-            Case 4
+            Case FILETYPE_Image_RGB
                 fileending = ".rgb"
-            Case 5, 6
+            Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                 fileending = ".mono"
             Case 32 To 47
                 fileending = ".c" + (currType - 31).ToString("00")
@@ -350,15 +350,15 @@ Partial Public Class Form1
 
             ' Prepare new extension
             Select Case currType
-                Case 1
+                Case FILETYPE_Binary
                     fileending = ".bin"
-                Case 2
+                Case FILETYPE_Text
                     fileending = ".txt"
-                Case 3
+                Case FILETYPE_TextResource
                     fileending = ".res"
-                Case 4
+                Case FILETYPE_Image_RGB
                     fileending = ".rgb"
-                Case 5, 6
+                Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                     fileending = ".mono"
                 Case 32 To 47
                     fileending = ".c" + (currType - 31).ToString("00")

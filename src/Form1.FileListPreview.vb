@@ -62,11 +62,11 @@ Partial Public Class Form1
 
                 Select Case CInt(gvFileList.Rows(gvFileList.SelectedRows(0).Index).Cells.Item("TypeNum").Value)
 
-                    Case 2 'TXT
+                    Case FILETYPE_Text 'TXT
                         tbPreview.Visible = True
                         pbPreview.Visible = False
                         tbPreview.Text = My.Computer.FileSystem.ReadAllText(tempPath & "/" & pID & ".txt")
-                    Case 3 'RES
+                    Case FILETYPE_TextResource 'RES
                         Dim input As IO.FileStream
 
                         tbPreview.Visible = True
@@ -117,7 +117,7 @@ Partial Public Class Form1
                         Next
                         input.Close()
 
-                    Case 4 ' RGB
+                    Case FILETYPE_Image_RGB ' RGB
                         Dim read16_1, read16_2 As Byte
                         Dim red, green, blue As Integer
                         Dim input As IO.FileStream
@@ -175,7 +175,7 @@ Partial Public Class Form1
 
                         input.Close()
 
-                    Case 5 ' MRAW
+                    Case FILETYPE_Image_Mono_for_TFT ' MRAW
 
                         Dim read8 As Byte
                         Dim t As Integer
@@ -246,7 +246,7 @@ Partial Public Class Form1
                         pbPreview.Image = newImage
 
                         input.Close()
-                    Case 6 ' MRAWV
+                    Case FILETYPE_Image_Mono ' MRAWV
 
                         Dim read8 As Byte
                         Dim input As IO.FileStream

@@ -131,13 +131,13 @@ Partial Public Class Form1
             ' types 32 to 47 map to .c01 to .c16 (35 becomes ".c04"), and any other type gets no
             ' extension.
             Select Case CInt(fullListRow.Cells("TypeNum").Value)
-                Case 1 : strConTmp &= ".bin"
-                Case 2 : strConTmp &= ".txt"
-                Case 3 : strConTmp &= ".res"
-                Case 4 : strConTmp &= ".rgb"
+                Case FILETYPE_Binary : strConTmp &= ".bin"
+                Case FILETYPE_Text : strConTmp &= ".txt"
+                Case FILETYPE_TextResource : strConTmp &= ".res"
+                Case FILETYPE_Image_RGB : strConTmp &= ".rgb"
                 ' Type 6 files also end in ".mono", so types 5 and 6 can only be told apart by
                 ' TypeNum.
-                Case 5 To 6 : strConTmp &= ".mono"
+                Case FILETYPE_Image_Mono_for_TFT To FILETYPE_Image_Mono : strConTmp &= ".mono"
                 Case 32 To 47 : strConTmp &= ".c" & (CInt(fullListRow.Cells("TypeNum").Value) - 31).ToString("00")
             End Select
 
@@ -163,7 +163,7 @@ Partial Public Class Form1
         If GenerateDialog.cbIncludeText.Checked = True Then
             Dim hasFiles As Boolean = False
             For Each fullListRow In gvFileList.Rows
-                If CInt(fullListRow.Cells("TypeNum").Value) = 2 Then
+                If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Text Then
                     hasFiles = True
                 End If
             Next
@@ -203,7 +203,7 @@ Partial Public Class Form1
                 Dim rowcount As Integer = 0
 
                 For Each fullListRow In gvFileList.Rows
-                    If CInt(fullListRow.Cells("TypeNum").Value) = 2 Then
+                    If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Text Then
                         row = table.AddRow()
                         row.Format.Font.Bold = False
                         row.HeadingFormat = False
@@ -241,7 +241,7 @@ Partial Public Class Form1
         If GenerateDialog.cbIncludeTextResource.Checked = True Then
             Dim hasFiles As Boolean = False
             For Each fullListRow In gvFileList.Rows
-                If CInt(fullListRow.Cells("TypeNum").Value) = 3 Then
+                If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_TextResource Then
                     hasFiles = True
                 End If
             Next
@@ -280,7 +280,7 @@ Partial Public Class Form1
                 Dim rowcount As Integer = 0
 
                 For Each fullListRow In gvFileList.Rows
-                    If CInt(fullListRow.Cells("TypeNum").Value) = 3 Then
+                    If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_TextResource Then
                         row = table.AddRow()
                         row.Format.Font.Bold = False
                         row.HeadingFormat = False
@@ -356,7 +356,7 @@ Partial Public Class Form1
             Dim fCol As Integer = 0
             Dim iPos As Integer = 0
             For Each fullListRow In gvFileList.Rows
-                If CInt(fullListRow.Cells("TypeNum").Value) = 4 Then
+                If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_RGB Then
                     hasFiles = True
                     fRow += 1
                 End If
@@ -382,7 +382,7 @@ Partial Public Class Form1
                 column.Format.Alignment = ParagraphAlignment.Left
 
                 For Each fullListRow In gvFileList.Rows
-                    If CInt(fullListRow.Cells("TypeNum").Value) = 4 Then
+                    If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_RGB Then
                         Dim fWidth As Integer = 0
                         Dim fHeight As Integer = 0
 
@@ -479,7 +479,7 @@ Partial Public Class Form1
             fCol = 0
 
             For Each fullListRow In gvFileList.Rows
-                If CInt(fullListRow.Cells("TypeNum").Value) = 5 Then
+                If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_Mono_for_TFT Then
                     hasFiles = True
                     fRow += 1
                 End If
@@ -505,7 +505,7 @@ Partial Public Class Form1
                 column.Format.Alignment = ParagraphAlignment.Left
 
                 For Each fullListRow In gvFileList.Rows
-                    If CInt(fullListRow.Cells("TypeNum").Value) = 5 Then
+                    If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_Mono_for_TFT Then
                         Dim fWidth As Integer = 0
                         Dim fHeight As Integer = 0
 
@@ -600,7 +600,7 @@ Partial Public Class Form1
             fCol = 0
 
             For Each fullListRow In gvFileList.Rows
-                If CInt(fullListRow.Cells("TypeNum").Value) = 6 Then
+                If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_Mono Then
                     hasFiles = True
                     fRow += 1
                 End If
@@ -626,7 +626,7 @@ Partial Public Class Form1
                 column.Format.Alignment = ParagraphAlignment.Left
 
                 For Each fullListRow In gvFileList.Rows
-                    If CInt(fullListRow.Cells("TypeNum").Value) = 6 Then
+                    If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_Mono Then
                         Dim fWidth As Integer = 0
                         Dim fHeight As Integer = 0
 

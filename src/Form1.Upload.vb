@@ -43,19 +43,19 @@ Partial Public Class Form1
                     strID = "0" & strID
                 End While
                 Select Case CInt(row.Cells("TypeNum").Value)
-                    Case 1
+                    Case FILETYPE_Binary
                         strID += ".bin"
                         Exit Select
-                    Case 2
+                    Case FILETYPE_Text
                         strID += ".txt"
                         Exit Select
-                    Case 3
+                    Case FILETYPE_TextResource
                         strID += ".res"
                         Exit Select
-                    Case 4
+                    Case FILETYPE_Image_RGB
                         strID += ".rgb"
                         Exit Select
-                    Case 5, 6
+                    Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         strID += ".mono"
                         Exit Select
                     ' Types 32 to 47 map to .c01 through .c16, so type 35 gives ".c04". Types not
@@ -82,13 +82,13 @@ Partial Public Class Form1
                 Next
 
                 Select Case CInt(row.Cells("TypeNum").Value)
-                    Case 3
+                    Case FILETYPE_TextResource
                         ' Val returns 0 for non-numeric text, so a bad Extra stores a zero size
                         ' instead of failing.
                         Dim sizex As Integer = Val(row.Cells("Extra").Value)
                         tagHeaders(ptr + 8) = (sizex And &HFF00) >> 8
                         tagHeaders(ptr + 9) = (sizex And &HFF)
-                    Case 4, 5, 6
+                    Case FILETYPE_Image_RGB, FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         Dim bstring As String = row.Cells("Extra").Value
 
                         ' Extra must be "x,y" for these types; without a comma, Substring throws.
@@ -200,19 +200,19 @@ Partial Public Class Form1
                     strID = "0" & strID
                 End While
                 Select Case CInt(row.Cells("TypeNum").Value)
-                    Case 1
+                    Case FILETYPE_Binary
                         strID += ".bin"
                         Exit Select
-                    Case 2
+                    Case FILETYPE_Text
                         strID += ".txt"
                         Exit Select
-                    Case 3
+                    Case FILETYPE_TextResource
                         strID += ".res"
                         Exit Select
-                    Case 4
+                    Case FILETYPE_Image_RGB
                         strID += ".rgb"
                         Exit Select
-                    Case 5, 6
+                    Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         strID += ".mono"
                         Exit Select
                     Case 32 To 47 'Codeform

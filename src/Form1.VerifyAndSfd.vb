@@ -141,15 +141,15 @@ Partial Public Class Form1
                     FileName = "0" + FileName
                 End While
                 Select Case CInt(DOR.Cells.Item("TypeNum").Value)
-                    Case 1
+                    Case FILETYPE_Binary
                         FileName += ".bin"
-                    Case 2
+                    Case FILETYPE_Text
                         FileName += ".txt"
-                    Case 3
+                    Case FILETYPE_TextResource
                         FileName += ".res"
-                    Case 4
+                    Case FILETYPE_Image_RGB
                         FileName += ".rgb"
-                    Case 5, 6
+                    Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         FileName += ".mono"
                     ' Types 32 to 47 give ".c01" to ".c16".
                     Case 32 To 47
@@ -169,12 +169,12 @@ Partial Public Class Form1
                     pageData(cursor + i + 16) = Asc(DOR.Cells.Item("Usernote").Value.ToString.Substring(i, 1))
                 Next i
                 Select Case CInt(DOR.Cells.Item("TypeNum").Value)
-                    Case 3
+                    Case FILETYPE_TextResource
                         ' Val returns 0 for text that does not start with a number.
                         Temp = Val(DOR.Cells.Item("Extra").Value)
                         pageData(cursor + 8) = (Temp And &HFF00) >> 8
                         pageData(cursor + 9) = (Temp And &HFF)
-                    Case 4, 5, 6
+                    Case FILETYPE_Image_RGB, FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         Dim deviceWidth As Integer
                         Dim deviceHeight As Integer
                         Dim info As String = DOR.Cells.Item("Extra").Value
@@ -214,15 +214,15 @@ Partial Public Class Form1
                     FileName = "0" + FileName
                 End While
                 Select Case CInt(DOR.Cells.Item("TypeNum").Value)
-                    Case 1
+                    Case FILETYPE_Binary
                         FileName += ".bin"
-                    Case 2
+                    Case FILETYPE_Text
                         FileName += ".txt"
-                    Case 3
+                    Case FILETYPE_TextResource
                         FileName += ".res"
-                    Case 4
+                    Case FILETYPE_Image_RGB
                         FileName += ".rgb"
-                    Case 5, 6
+                    Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         FileName += ".mono"
                     Case 32 To 47
                         FileName += ".c" + (CInt(DOR.Cells.Item("TypeNum").Value) - 31).ToString("00")
