@@ -97,7 +97,7 @@ Partial Public Class Form1
         lbManufacturer.Text = TargetDevice.Manufacturer
         lbType.Text = TargetDevice.Type
         lbSize.Text = TargetDevice.Size.ToString + " Mbit (" + (TargetDevice.Pages).ToString + " Pages)"
-        lbFreeSpace.Text = (TargetDevice.Pages - 32).ToString + " Pages (0%)"
+        lbFreeSpace.Text = (TargetDevice.Pages - ReservedPages).ToString + " Pages (0%)"
         updateFreeSpace()
         btAddBinary.Enabled = True
         btAddImageRGB.Enabled = True
@@ -298,7 +298,7 @@ Partial Public Class Form1
             FileSize = New IO.FileInfo(dialogOpen.FileName).Length
             ' Whole 256-byte pages, rounded up: 1000 bytes gives 4 pages, and an empty file gives
             ' 0.
-            pages = Math.Ceiling(FileSize / 256)
+            pages = Math.Ceiling(FileSize / FlashPageSize)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
                 ' The temp name is the row index padded to 16 digits, e.g. row 3 becomes
                 ' 0000000000000003.bin. File.Copy without overwrite throws if that name already
@@ -318,7 +318,7 @@ Partial Public Class Form1
                 cbDevices.Enabled = False
                 updateFreeSpace()
             Else
-                MsgBox("Not enough space left for this file!", 0 + 48, "Error")
+                MsgBox("Not enough space left for this file!", MsgBoxStyle.Exclamation, "Error")
             End If
         End If
 
@@ -335,7 +335,7 @@ Partial Public Class Form1
         dialogOpen.Filter = "Text Files (*.txt)|*.txt|All Files (*.*)|*.*"
         If dialogOpen.ShowDialog = Windows.Forms.DialogResult.OK Then
             FileSize = New IO.FileInfo(dialogOpen.FileName).Length
-            pages = Math.Ceiling(FileSize / 256)
+            pages = Math.Ceiling(FileSize / FlashPageSize)
             ' Space is checked against the source file size before the preview dialog is shown.
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
                 TextDialog.TextBox.Text = My.Computer.FileSystem.ReadAllText(dialogOpen.FileName)
@@ -356,7 +356,7 @@ Partial Public Class Form1
                 End If
                 updateFreeSpace()
             Else
-                MsgBox("Not enough space left for this file!", 0 + 48, "Error")
+                MsgBox("Not enough space left for this file!", MsgBoxStyle.Exclamation, "Error")
             End If
         End If
 
@@ -390,7 +390,7 @@ Partial Public Class Form1
             Loop
             FileReader.Close()
             If linesfound > MaxStringsInResource Then
-                MsgBox("Too many strings!", 0 + 48, "Error")
+                MsgBox("Too many strings!", MsgBoxStyle.Exclamation, "Error")
                 Exit Sub
             End If
             ' ReDim (n) makes n + 1 elements, so the last slot stays unused.
@@ -417,7 +417,7 @@ Partial Public Class Form1
 
             hexcounter = gvFileList.RowCount.ToString
             ' Whole pages for the count, the offset/length table and the strings, rounded up.
-            pages = Math.Ceiling(((linesfound * 2) * 2 + 2 + currentdatasize) / 256)
+            pages = Math.Ceiling(((linesfound * 2) * 2 + 2 + currentdatasize) / FlashPageSize)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
                 TextDialog.TextBox.Text = ""
                 TextDialog.TextBox.AppendText("Number of lines found: " + linesfound.ToString + vbCrLf)
@@ -447,7 +447,7 @@ Partial Public Class Form1
                     Next
                     FileClose(ResFile)
                     FileSize = New IO.FileInfo(tempPath + "/" + hexcounter).Length
-                    pages = Math.Ceiling(FileSize / 256)
+                    pages = Math.Ceiling(FileSize / FlashPageSize)
                     'this is strange, but attempt to fix bug where the graphics card crashes
                     Application.DoEvents()
                     newRow = New String() {gvFileList.RowCount.ToString, "Text Resource", pages.ToString, "", Path.GetFileName(dialogOpen.FileName), dialogOpen.FileName, FILETYPE_TextResource.ToString, linesfound.ToString}
@@ -457,7 +457,7 @@ Partial Public Class Form1
                 End If
                 updateFreeSpace()
             Else
-                MsgBox("Not enough space left for this file!", 0 + 48, "Error")
+                MsgBox("Not enough space left for this file!", MsgBoxStyle.Exclamation, "Error")
             End If
         End If
 
@@ -493,7 +493,7 @@ Partial Public Class Form1
             ImageForm.Visible = True
             ' Two bytes per pixel: 320 × 240 gives 153600 bytes, which is 600 pages.
             FileSize = ImageForm.pbConverter.Image.Height * ImageForm.pbConverter.Image.Width * 2
-            pages = Math.Ceiling(FileSize / 256)
+            pages = Math.Ceiling(FileSize / FlashPageSize)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
                 hexcounter = gvFileList.RowCount.ToString
                 Do While hexcounter.Length < 16
@@ -549,7 +549,7 @@ Partial Public Class Form1
                 Threading.Thread.Sleep(1000)
 
             Else
-                MsgBox("Not enough space left for this file!", 0 + 48, "Error")
+                MsgBox("Not enough space left for this file!", MsgBoxStyle.Exclamation, "Error")
             End If
             ImageForm.Visible = False
         End If

@@ -55,7 +55,7 @@ Partial Public Class Form1
             FileSize = (imgHeight * ImageForm.pbConverter.Image.Width) / 8
 
             ' Calculate page need
-            PageCount = Math.Ceiling(FileSize / 256)
+            PageCount = Math.Ceiling(FileSize / FlashPageSize)
 
             ' Check free pages
             If PageCount <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
@@ -235,7 +235,7 @@ Partial Public Class Form1
                 M.Dispose()
 
             Else
-                MsgBox("Not enough space left for this file!", 0 & 48, "Error")
+                MsgBox("Not enough space left for this file!", MsgBoxStyle.Exclamation, "Error")
             End If
             ImageForm.Visible = False
 
@@ -265,7 +265,7 @@ Partial Public Class Form1
             FileSize = fi.Length
 
             ' Calculate page need
-            PageCount = Math.Ceiling(FileSize / 256)
+            PageCount = Math.Ceiling(FileSize / FlashPageSize)
 
             ' Check free pages
             If PageCount <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
@@ -302,7 +302,7 @@ Partial Public Class Form1
                 updateFreeSpace()
 
             Else
-                MsgBox("Not enough space left for this file!", 0 & 48, "Error")
+                MsgBox("Not enough space left for this file!", MsgBoxStyle.Exclamation, "Error")
             End If
         End If
 

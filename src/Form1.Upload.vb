@@ -10,7 +10,7 @@ Partial Public Class Form1
             Dim verifyAfterUpload As Boolean = UploadDialog.cbVerify.Checked
             ' This starts at the last header page index so the counter ends at the index of the
             ' final page. With files of 3 and 5 pages the total is 39.
-            progTotalPages = 31
+            progTotalPages = ReservedPages - 1
 
             'Tagheader generation here
             Dim tagHeaders(8192) As Byte
@@ -167,8 +167,8 @@ Partial Public Class Form1
             uploadForm.Update()
 
             'Upload 1st 32 pages
-            For p As Integer = 0 To 31 Step 1
-                For i As Integer = 0 To 255 Step 1
+            For p As Integer = 0 To ReservedPages - 1 Step 1
+                For i As Integer = 0 To FlashPageSize - 1 Step 1
                     pageBuffer(i) = tagHeaders(i + (p * FlashPageSize))
                 Next
 
@@ -299,7 +299,7 @@ Partial Public Class Form1
 
         ' The checksum is the sum of all 256 bytes, and only its low byte is sent. A page of 0xFF
         ' sums to 65280 (0xFF00) and sends 0x00.
-        For i As Integer = 0 To 255 Step 1
+        For i As Integer = 0 To FlashPageSize - 1 Step 1
             checksum += pageBuffer(i)
         Next
 
@@ -332,7 +332,7 @@ Partial Public Class Form1
 
         ' ReservedPages serves as the chunk size here: 256 bytes go out in eight 32-byte chunks,
         ' and each needs its own ACK before the next.
-        For i2 As Integer = 0 To 255 Step ReservedPages
+        For i2 As Integer = 0 To FlashPageSize - 1 Step ReservedPages
             ' buffer is cleared before each chunk so the previous ACK is not taken for this one.
             buffer = ""
             For i As Integer = 0 To ReservedPages - 1 Step 1

@@ -77,7 +77,7 @@ Partial Public Class Form1
         End If
 
         dataArray = Convert.FromBase64CharArray(buffer, 0, 344)
-        For temp2 = 0 To 255
+        For temp2 = 0 To FlashPageSize - 1
             If (pageBuffer(temp2) <> dataArray(temp2)) Then
                 uploadForm.pbVerify.Image = My.Resources.cross
                 uploadForm.pbDone.Image = My.Resources.cross
@@ -121,7 +121,7 @@ Partial Public Class Form1
             saveForm.Visible = True
             ' Counts from the last header page index, so it ends as the index of the last page
             ' written.
-            progTotalPages = 31
+            progTotalPages = ReservedPages - 1
             ' Header bytes that no entry sets stay 0xFF, the value of erased flash.
             For i = 0 To 8192 - 1
                 pageData(i) = &HFF
@@ -200,8 +200,8 @@ Partial Public Class Form1
             File.WriteLine()
             ' Index of the last page. For example, 32 header pages plus 10 file pages gives 41.
             File.WriteLine(TotalPages - 1)
-            For page = 0 To 31
-                For i = 0 To 255
+            For page = 0 To ReservedPages - 1
+                For i = 0 To FlashPageSize - 1
                     pageBuffer(i) = pageData((i + (page * FlashPageSize)))
                 Next
                 Dim mybase64 As String = Convert.ToBase64String(pageBuffer, 0, FlashPageSize)
@@ -242,7 +242,7 @@ Partial Public Class Form1
                     If Not (Temp = 0) Then
                         FileSize += Temp
                         If Temp < FlashPageSize Then
-                            For X As Integer = Temp To 255
+                            For X As Integer = Temp To FlashPageSize - 1
                                 pageBuffer(X) = &HFF
                             Next
                         End If
