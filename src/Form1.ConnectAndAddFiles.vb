@@ -287,7 +287,7 @@ Partial Public Class Form1
 
     Private Sub btAddBinary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAddBinary.Click
 
-        Dim hexcounter As String = ""
+        Dim tempName As String = ""
         Dim i As Integer
         Dim FileSize As Long = 0
         Dim newRow() As String
@@ -303,12 +303,12 @@ Partial Public Class Form1
                 ' The temp name is the row index padded to 16 digits, e.g. row 3 becomes
                 ' 0000000000000003.bin. File.Copy without overwrite throws if that name already
                 ' exists.
-                hexcounter = gvFileList.RowCount.ToString
-                Do While hexcounter.Length < 16
-                    hexcounter = "0" & hexcounter
+                tempName = gvFileList.RowCount.ToString
+                Do While tempName.Length < 16
+                    tempName = "0" & tempName
                 Loop
-                hexcounter = hexcounter + ".bin"
-                File.Copy(dialogOpen.FileName, tempPath + "/" + hexcounter)
+                tempName = tempName + ".bin"
+                File.Copy(dialogOpen.FileName, tempPath + "/" + tempName)
                 ' Columns are index, type, pages, an empty field, file name, full path and type
                 ' code. Text uses "2", text resource "3" plus the line count, and colour image "4"
                 ' plus "width,height".
@@ -326,7 +326,7 @@ Partial Public Class Form1
 
     Private Sub btAddText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAddText.Click
 
-        Dim hexcounter As String = ""
+        Dim tempName As String = ""
         Dim i As Integer
         Dim FileSize As Long = 0
         Dim newRow() As String
@@ -340,12 +340,12 @@ Partial Public Class Form1
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
                 TextDialog.TextBox.Text = My.Computer.FileSystem.ReadAllText(dialogOpen.FileName)
                 If TextDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    hexcounter = gvFileList.RowCount.ToString
-                    Do While hexcounter.Length < 16
-                        hexcounter = "0" & hexcounter
+                    tempName = gvFileList.RowCount.ToString
+                    Do While tempName.Length < 16
+                        tempName = "0" & tempName
                     Loop
-                    hexcounter = hexcounter + ".txt"
-                    File.Copy(dialogOpen.FileName, tempPath + "/" + hexcounter)
+                    tempName = tempName + ".txt"
+                    File.Copy(dialogOpen.FileName, tempPath + "/" + tempName)
                     'this is strange, but attempt to fix bug where the graphics card crashes
                     Application.DoEvents()
 
@@ -364,7 +364,7 @@ Partial Public Class Form1
 
     Private Sub btAddTextResource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAddTextResource.Click
 
-        Dim hexcounter As String = ""
+        Dim tempName As String = ""
         Dim ResFile As Integer
         Dim FileSize As Long = 0
         Dim newRow() As String
@@ -415,7 +415,7 @@ Partial Public Class Form1
             Next
             FileReader.Close()
 
-            hexcounter = gvFileList.RowCount.ToString
+            tempName = gvFileList.RowCount.ToString
             ' Whole pages for the count, the offset/length table and the strings, rounded up.
             pages = Math.Ceiling(((linesfound * 2) * 2 + 2 + currentdatasize) / FlashPageSize)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
@@ -425,13 +425,13 @@ Partial Public Class Form1
                     TextDialog.TextBox.AppendText(i.ToString("00000") + " : (Offset: " + lineoffset(i).ToString("00000") + ", Length: " + linelength(i).ToString("000") + ") '" + textline(i) + "'" + vbCrLf)
                 Next
                 If TextDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    hexcounter = gvFileList.RowCount.ToString
-                    Do While hexcounter.Length < 16
-                        hexcounter = "0" & hexcounter
+                    tempName = gvFileList.RowCount.ToString
+                    Do While tempName.Length < 16
+                        tempName = "0" & tempName
                     Loop
-                    hexcounter = hexcounter + ".res"
+                    tempName = tempName + ".res"
                     ResFile = FreeFile()
-                    FileOpen(ResFile, tempPath + "/" + hexcounter, OpenMode.Output)
+                    FileOpen(ResFile, tempPath + "/" + tempName, OpenMode.Output)
                     ' Count first, high byte then low byte, followed by one offset/length pair per
                     ' line and then the strings back to back with no separators.
                     Print(ResFile, Chr(linesfound >> 8))
@@ -446,7 +446,7 @@ Partial Public Class Form1
                         Print(ResFile, textline(i))
                     Next
                     FileClose(ResFile)
-                    FileSize = New IO.FileInfo(tempPath + "/" + hexcounter).Length
+                    FileSize = New IO.FileInfo(tempPath + "/" + tempName).Length
                     pages = Math.Ceiling(FileSize / FlashPageSize)
                     'this is strange, but attempt to fix bug where the graphics card crashes
                     Application.DoEvents()
@@ -465,7 +465,7 @@ Partial Public Class Form1
 
     Private Sub btAddImageRGB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAddImageRGB.Click
 
-        Dim hexcounter As String = ""
+        Dim tempName As String = ""
         Dim pixel As UInt16
         Dim B, G, R As Integer
         Dim bmp As Bitmap
@@ -495,12 +495,12 @@ Partial Public Class Form1
             FileSize = ImageForm.pbConverter.Image.Height * ImageForm.pbConverter.Image.Width * 2
             pages = Math.Ceiling(FileSize / FlashPageSize)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then
-                hexcounter = gvFileList.RowCount.ToString
-                Do While hexcounter.Length < 16
-                    hexcounter = "0" & hexcounter
+                tempName = gvFileList.RowCount.ToString
+                Do While tempName.Length < 16
+                    tempName = "0" & tempName
                 Loop
-                hexcounter = hexcounter + ".rgb"
-                FileOpen(ImageFile, tempPath + "/" + hexcounter, OpenMode.Output)
+                tempName = tempName + ".rgb"
+                FileOpen(ImageFile, tempPath + "/" + tempName, OpenMode.Output)
                 ImageForm.pgbConverter.Value = 0
 
                 bmp = New Bitmap(ImageForm.pbConverter.Image)

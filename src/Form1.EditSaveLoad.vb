@@ -191,13 +191,13 @@ Partial Public Class Form1
                 FileClose(outFile)
 
                 ' Add new item to end of list
-                Dim deviceName As String
+                Dim fileType As String
                 ' TypeNum 5 marks the row layout and 6 the column layout. Deleting maps both back
                 ' to ".mono".
                 If cbTarget.SelectedIndex = 0 Then
-                    deviceName = FILETYPE_Image_Mono_for_TFT.ToString
+                    fileType = FILETYPE_Image_Mono_for_TFT.ToString
                 Else
-                    deviceName = FILETYPE_Image_Mono.ToString
+                    fileType = FILETYPE_Image_Mono.ToString
                 End If
 
                 Dim str(7) As String
@@ -207,7 +207,7 @@ Partial Public Class Form1
                 str(3) = ""
                 str(4) = IO.Path.GetFileName(dialogOpen.FileName)
                 str(5) = dialogOpen.FileName
-                str(6) = deviceName
+                str(6) = fileType
                 ' Extra holds "width,height" of the converted picture, e.g. "128,64".
                 str(7) = M.Width.ToString() & "," & M.Height.ToString()
 

@@ -122,31 +122,31 @@ Partial Public Class Form1
             row.Cells(1).AddParagraph(CStr(fullListRow.Cells("Type").Value))
             ' File names in tempPath are the ID left-padded with zeros to 16 characters, so ID 7
             ' becomes "0000000000000007". An ID already 16 characters or longer is left unchanged.
-            Dim strConTmp As String = CStr(fullListRow.Cells("ID").Value)
-            Do While strConTmp.Length < 16
-                strConTmp = "0" & strConTmp
+            Dim tempName As String = CStr(fullListRow.Cells("ID").Value)
+            Do While tempName.Length < 16
+                tempName = "0" & tempName
             Loop
 
             ' These extensions must match how the files are stored. Types 5 and 6 share ".mono",
             ' types 32 to 47 map to .c01 to .c16 (35 becomes ".c04"), and any other type gets no
             ' extension.
             Select Case CInt(fullListRow.Cells("TypeNum").Value)
-                Case FILETYPE_Binary : strConTmp &= ".bin"
-                Case FILETYPE_Text : strConTmp &= ".txt"
-                Case FILETYPE_TextResource : strConTmp &= ".res"
-                Case FILETYPE_Image_RGB : strConTmp &= ".rgb"
+                Case FILETYPE_Binary : tempName &= ".bin"
+                Case FILETYPE_Text : tempName &= ".txt"
+                Case FILETYPE_TextResource : tempName &= ".res"
+                Case FILETYPE_Image_RGB : tempName &= ".rgb"
                 ' Type 6 files also end in ".mono", so types 5 and 6 can only be told apart by
                 ' TypeNum.
-                Case FILETYPE_Image_Mono_for_TFT To FILETYPE_Image_Mono : strConTmp &= ".mono"
-                Case 32 To 47 : strConTmp &= ".c" & (CInt(fullListRow.Cells("TypeNum").Value) - 31).ToString("00")
+                Case FILETYPE_Image_Mono_for_TFT To FILETYPE_Image_Mono : tempName &= ".mono"
+                Case 32 To 47 : tempName &= ".c" & (CInt(fullListRow.Cells("TypeNum").Value) - 31).ToString("00")
             End Select
 
 
             ' FileInfo.Length throws if the file does not exist, which aborts the whole report.
-            Dim fInC As New IO.FileInfo(tempPath & "/" & strConTmp)
+            Dim fileInfo As New IO.FileInfo(tempPath & "/" & tempName)
             ' The spaces in the format are literal group separators, so 1234567 prints as "1 234
             ' 567".
-            row.Cells(2).AddParagraph(fInC.Length.ToString("# ### ##0"))
+            row.Cells(2).AddParagraph(fileInfo.Length.ToString("# ### ##0"))
             row.Cells(3).AddParagraph(CStr(fullListRow.Cells("Usernote").Value))
             row.Cells(4).AddParagraph(CStr(fullListRow.Cells("Filename").Value))
         Next
@@ -209,17 +209,17 @@ Partial Public Class Form1
                         row.HeadingFormat = False
                         row.Format.Font.Color = Colors.Black
                         row.Cells(0).AddParagraph(CStr(fullListRow.Cells("ID").Value))
-                        Dim strConTmp As String = CStr(fullListRow.Cells("ID").Value)
-                        Do While strConTmp.Length < 16
-                            strConTmp = "0" & strConTmp
+                        Dim tempName As String = CStr(fullListRow.Cells("ID").Value)
+                        Do While tempName.Length < 16
+                            tempName = "0" & tempName
                         Loop
 
-                        strConTmp &= ".txt"
+                        tempName &= ".txt"
 
 
                         ' Paths are built with "/" as the separator, which Windows file APIs
                         ' accept.
-                        Dim pText As StreamReader = New IO.StreamReader(tempPath & "/" & strConTmp)
+                        Dim pText As StreamReader = New IO.StreamReader(tempPath & "/" & tempName)
                         Do Until pText.EndOfStream = True
                             row.Cells(1).AddParagraph(pText.ReadLine())
                             rowcount += 1
@@ -286,17 +286,17 @@ Partial Public Class Form1
                         row.HeadingFormat = False
                         row.Format.Font.Color = Colors.Black
                         row.Cells(0).AddParagraph(CStr(fullListRow.Cells("ID").Value))
-                        Dim strConTmp As String = CStr(fullListRow.Cells("ID").Value)
-                        Do While strConTmp.Length < 16
-                            strConTmp = "0" & strConTmp
+                        Dim tempName As String = CStr(fullListRow.Cells("ID").Value)
+                        Do While tempName.Length < 16
+                            tempName = "0" & tempName
                         Loop
 
-                        strConTmp &= ".res"
+                        tempName &= ".res"
 
                         ' The .res layout is a 16-bit big-endian string count, then one (start,
                         ' length) pair of 16-bit big-endian values per string, then the string
                         ' bytes. For example, a count of 0x01 0x2C means 300 strings.
-                        Dim pText As FileStream = New IO.FileStream(tempPath & "/" & strConTmp, IO.FileMode.Open)
+                        Dim pText As FileStream = New IO.FileStream(tempPath & "/" & tempName, IO.FileMode.Open)
                         ' On a truncated file ReadByte returns -1, which does not fit a Byte and
                         ' throws.
                         Dim temp1 As Byte = pText.ReadByte()
@@ -402,12 +402,12 @@ Partial Public Class Form1
                             row.Format.Font.Color = Colors.Black
                         End If
 
-                        Dim strConTmp As String = CStr(fullListRow.Cells("ID").Value)
-                        Do While strConTmp.Length < 16
-                            strConTmp = "0" & strConTmp
+                        Dim tempName As String = CStr(fullListRow.Cells("ID").Value)
+                        Do While tempName.Length < 16
+                            tempName = "0" & tempName
                         Loop
 
-                        strConTmp &= ".rgb"
+                        tempName &= ".rgb"
 
                         ' Extra must hold "width,height", for example "320,240". Without a comma,
                         ' IndexOf returns -1 and Substring throws.
@@ -418,7 +418,7 @@ Partial Public Class Form1
 
                         Dim tBMP As Bitmap = New Bitmap(fWidth, fHeight)
 
-                        Dim pRGB As FileStream = New System.IO.FileStream(tempPath & "/" & strConTmp, System.IO.FileMode.Open)
+                        Dim pRGB As FileStream = New System.IO.FileStream(tempPath & "/" & tempName, System.IO.FileMode.Open)
                         Dim tempC1, tempC2 As Byte
                         Dim tempC As Integer
                         Dim tempR, tempG, tempB As Integer
@@ -426,24 +426,24 @@ Partial Public Class Form1
                         ' The masks move each field to the top of an 8-bit channel, so the low
                         ' bits stay zero. For example, 0xF800 gives R=248, 0x07E0 gives G=252 and
                         ' 0x001F gives B=248, so no channel reaches 255.
-                        For YaK As Integer = 0 To fHeight - 1
-                            For YaJ As Integer = 0 To fWidth - 1
+                        For y As Integer = 0 To fHeight - 1
+                            For x As Integer = 0 To fWidth - 1
                                 tempC1 = pRGB.ReadByte()
                                 tempC2 = pRGB.ReadByte()
                                 tempC = (CInt(tempC1) << 8) + tempC2
                                 tempR = (tempC And &HF800) >> 8
                                 tempG = (tempC And &H7E0) >> 3
                                 tempB = (tempC And &H1F) << 3
-                                tBMP.SetPixel(YaJ, YaK, System.Drawing.Color.FromArgb(tempR, tempG, tempB))
+                                tBMP.SetPixel(x, y, System.Drawing.Color.FromArgb(tempR, tempG, tempB))
                             Next
                         Next
                         ' Images wider than 313 pixels are scaled down to a width of 313 with the
                         ' aspect ratio kept. For example, 320x240 gives a ratio of about 1.0224
                         ' and a result of 313x235. Images 313 pixels wide or narrower are saved
                         ' unscaled.
-                        Dim watio As Double = fWidth / 313
-                        If watio > 1 Then
-                            Dim bBMP As Bitmap = New Bitmap(CInt(fWidth / watio), CInt(fHeight / watio))
+                        Dim ratio As Double = fWidth / 313
+                        If ratio > 1 Then
+                            Dim bBMP As Bitmap = New Bitmap(CInt(fWidth / ratio), CInt(fHeight / ratio))
                             Dim g As Graphics = Graphics.FromImage(bBMP)
                             ' The destination rectangle is one pixel larger than bBMP on each
                             ' axis, and the overhang is clipped.
@@ -523,12 +523,12 @@ Partial Public Class Form1
                             row.Format.Font.Color = Colors.Black
                         End If
 
-                        Dim strConTmp As String = CStr(fullListRow.Cells("ID").Value)
-                        Do While strConTmp.Length < 16
-                            strConTmp = "0" & strConTmp
+                        Dim tempName As String = CStr(fullListRow.Cells("ID").Value)
+                        Do While tempName.Length < 16
+                            tempName = "0" & tempName
                         Loop
 
-                        strConTmp &= ".mono"
+                        tempName &= ".mono"
 
                         Dim tempExtra As String = fullListRow.Cells("Extra").Value
 
@@ -541,7 +541,7 @@ Partial Public Class Form1
                         iPos = 7
 
                         Dim tBMP As Bitmap = New Bitmap(fWidth, fHeight)
-                        Dim pMono As FileStream = New IO.FileStream(tempPath & "/" & strConTmp, IO.FileMode.Open)
+                        Dim pMono As FileStream = New IO.FileStream(tempPath & "/" & tempName, IO.FileMode.Open)
 
                         ' The first byte is loaded before the loop because the loop only reads the
                         ' next byte after all 8 bits of the current one are used.
@@ -551,12 +551,12 @@ Partial Public Class Form1
                         ' down, a set bit is black, and rows are not padded to a byte boundary.
                         ' With a width of 10, row 0 uses all of byte 0 plus bits 7 and 6 of byte
                         ' 1, and row 1 starts at bit 5 of byte 1.
-                        For YaK As Integer = 0 To fHeight - 1
-                            For YaJ As Integer = 0 To fWidth - 1
+                        For y As Integer = 0 To fHeight - 1
+                            For x As Integer = 0 To fWidth - 1
                                 If (tempMonoByte And (CInt(1) << iPos)) = 0 Then
-                                    tBMP.SetPixel(YaJ, YaK, System.Drawing.Color.White)
+                                    tBMP.SetPixel(x, y, System.Drawing.Color.White)
                                 Else
-                                    tBMP.SetPixel(YaJ, YaK, System.Drawing.Color.Black)
+                                    tBMP.SetPixel(x, y, System.Drawing.Color.Black)
                                 End If
                                 iPos -= 1
                                 If iPos < 0 Then
@@ -568,9 +568,9 @@ Partial Public Class Form1
                             Next
                         Next
 
-                        Dim watio As Double = fWidth / 313
-                        If watio > 1 Then
-                            Dim bBMP As Bitmap = New Bitmap(CInt(fWidth / watio), CInt(fHeight / watio))
+                        Dim ratio As Double = fWidth / 313
+                        If ratio > 1 Then
+                            Dim bBMP As Bitmap = New Bitmap(CInt(fWidth / ratio), CInt(fHeight / ratio))
                             Dim g As Graphics = Graphics.FromImage(bBMP)
                             g.DrawImage(tBMP, 0, 0, bBMP.Width + 1, bBMP.Height + 1)
                             bBMP.Save(tempPath + "/tempmonotft" + fullListRow.Cells("ID").Value + ".png", Imaging.ImageFormat.Png)
@@ -644,12 +644,12 @@ Partial Public Class Form1
                             row.Format.Font.Color = Colors.Black
                         End If
 
-                        Dim strConTmp As String = CStr(fullListRow.Cells("ID").Value)
-                        Do While strConTmp.Length < 16
-                            strConTmp = "0" & strConTmp
+                        Dim tempName As String = CStr(fullListRow.Cells("ID").Value)
+                        Do While tempName.Length < 16
+                            tempName = "0" & tempName
                         Loop
 
-                        strConTmp &= ".mono"
+                        tempName &= ".mono"
 
                         Dim tempExtra As String = fullListRow.Cells("Extra").Value
 
@@ -660,19 +660,19 @@ Partial Public Class Form1
                         iPos = 7
 
                         Dim tBMP As Bitmap = New Bitmap(fWidth, fHeight)
-                        Dim pMono As FileStream = New IO.FileStream(tempPath & "/" & strConTmp, IO.FileMode.Open)
+                        Dim pMono As FileStream = New IO.FileStream(tempPath & "/" & tempName, IO.FileMode.Open)
                         ' Type 6 uses a vertical layout. Each byte is a column of 8 pixels with
                         ' bit 0 at the top, and the bytes run across the full width for each band
                         ' of 8 rows. The file therefore holds width * ceil(height / 8) bytes. For
                         ' a height of 20, this loop fills rows 0 to 15 in two bands.
-                        For YaK As Integer = 0 To CInt(Math.Floor((fHeight / 8)) * 8) - 1 Step 8
-                            For YaJ As Integer = 0 To fWidth - 1
+                        For y As Integer = 0 To CInt(Math.Floor((fHeight / 8)) * 8) - 1 Step 8
+                            For x As Integer = 0 To fWidth - 1
                                 tempMonoByte = pMono.ReadByte()
                                 For iPos = 0 To 7
                                     If (tempMonoByte And (CInt(1) << iPos)) = 0 Then
-                                        tBMP.SetPixel(YaJ, YaK + iPos, System.Drawing.Color.White)
+                                        tBMP.SetPixel(x, y + iPos, System.Drawing.Color.White)
                                     Else
-                                        tBMP.SetPixel(YaJ, YaK + iPos, System.Drawing.Color.Black)
+                                        tBMP.SetPixel(x, y + iPos, System.Drawing.Color.Black)
                                     End If
                                 Next
                             Next
@@ -682,21 +682,21 @@ Partial Public Class Form1
                         ' its low (height Mod 8) bits are drawn. For a height of 20, bits 0 to 3
                         ' become rows 16 to 19.
                         If fHeight Mod 8 <> 0 Then
-                            For YaJ As Integer = 0 To fWidth - 1
+                            For x As Integer = 0 To fWidth - 1
                                 tempMonoByte = pMono.ReadByte()
                                 For iPos = 0 To (fHeight Mod 8) - 1
                                     If (tempMonoByte And (CInt(1) << iPos)) = 0 Then
-                                        tBMP.SetPixel(YaJ, CInt(Math.Floor((fHeight / 8)) * 8) + iPos, System.Drawing.Color.White)
+                                        tBMP.SetPixel(x, CInt(Math.Floor((fHeight / 8)) * 8) + iPos, System.Drawing.Color.White)
                                     Else
-                                        tBMP.SetPixel(YaJ, CInt(Math.Floor((fHeight / 8)) * 8) + iPos, System.Drawing.Color.Black)
+                                        tBMP.SetPixel(x, CInt(Math.Floor((fHeight / 8)) * 8) + iPos, System.Drawing.Color.Black)
                                     End If
                                 Next
                             Next
                         End If
 
-                        Dim watio As Double = fWidth / 313
-                        If watio > 1 Then
-                            Dim bBMP As Bitmap = New Bitmap(CInt(fWidth / watio), CInt(fHeight / watio))
+                        Dim ratio As Double = fWidth / 313
+                        If ratio > 1 Then
+                            Dim bBMP As Bitmap = New Bitmap(CInt(fWidth / ratio), CInt(fHeight / ratio))
                             Dim g As Graphics = Graphics.FromImage(bBMP)
                             g.DrawImage(tBMP, 0, 0, bBMP.Width + 1, bBMP.Height + 1)
                             bBMP.Save(tempPath + "/tempmono" + fullListRow.Cells("ID").Value + ".png", Imaging.ImageFormat.Png)

@@ -107,7 +107,7 @@ Partial Public Class Form1
         Dim FileName As String
         Dim FI As FileInfo
         Dim OutFilePath As String
-        Dim DOR As DataGridViewRow
+        Dim row As DataGridViewRow
         Dim cursor As Integer
 
         Dim Temp As Integer
@@ -126,21 +126,21 @@ Partial Public Class Form1
             For i = 0 To 8192 - 1
                 pageData(i) = &HFF
             Next
-            For Each DOR In gvFileList.Rows
+            For Each row In gvFileList.Rows
                 ' Entry bytes 0-1 hold the first page of the file, big-endian. For example, two
                 ' files of 3 pages each start at 32 and 35.
                 pageData(cursor) = (TotalPages And &HFF00) >> 8
                 pageData(cursor + 1) = (TotalPages And &HFF)
-                TotalPages = TotalPages + CInt(DOR.Cells.Item("Pages").Value)
-                progTotalPages = progTotalPages + CInt(DOR.Cells.Item("Pages").Value)
-                pageData(cursor + 2) = CInt(DOR.Cells.Item("TypeNum").Value)
-                FileName = DOR.Cells.Item("ID").Value
+                TotalPages = TotalPages + CInt(row.Cells.Item("Pages").Value)
+                progTotalPages = progTotalPages + CInt(row.Cells.Item("Pages").Value)
+                pageData(cursor + 2) = CInt(row.Cells.Item("TypeNum").Value)
+                FileName = row.Cells.Item("ID").Value
                 ' The name is the ID left-padded with zeros to 16 characters. The second loop must
                 ' build it the same way, or sizes and data come from different files.
                 While FileName.Length < 16
                     FileName = "0" + FileName
                 End While
-                Select Case CInt(DOR.Cells.Item("TypeNum").Value)
+                Select Case CInt(row.Cells.Item("TypeNum").Value)
                     Case FILETYPE_Binary
                         FileName += ".bin"
                     Case FILETYPE_Text
@@ -153,7 +153,7 @@ Partial Public Class Form1
                         FileName += ".mono"
                     ' Types 32 to 47 give ".c01" to ".c16".
                     Case 32 To 47
-                        FileName += ".c" + (CInt(DOR.Cells.Item("TypeNum").Value) - 31).ToString("00")
+                        FileName += ".c" + (CInt(row.Cells.Item("TypeNum").Value) - 31).ToString("00")
                 End Select
 
                 FI = New FileInfo(tempPath + "/" + FileName)
@@ -165,28 +165,28 @@ Partial Public Class Form1
                 pageData(cursor + 7) = (FileSize And &HFF)
                 ' Usernote starts at byte 16, and only its first 16 characters fit inside its
                 ' entry.
-                For i = 0 To Math.Min(DOR.Cells.Item("Usernote").Value.ToString.Length, 16) - 1
-                    pageData(cursor + i + 16) = Asc(DOR.Cells.Item("Usernote").Value.ToString.Substring(i, 1))
+                For i = 0 To Math.Min(row.Cells.Item("Usernote").Value.ToString.Length, 16) - 1
+                    pageData(cursor + i + 16) = Asc(row.Cells.Item("Usernote").Value.ToString.Substring(i, 1))
                 Next i
-                Select Case CInt(DOR.Cells.Item("TypeNum").Value)
+                Select Case CInt(row.Cells.Item("TypeNum").Value)
                     Case FILETYPE_TextResource
                         ' Val returns 0 for text that does not start with a number.
-                        Temp = Val(DOR.Cells.Item("Extra").Value)
+                        Temp = Val(row.Cells.Item("Extra").Value)
                         pageData(cursor + 8) = (Temp And &HFF00) >> 8
                         pageData(cursor + 9) = (Temp And &HFF)
                     Case FILETYPE_Image_RGB, FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
-                        Dim deviceWidth As Integer
-                        Dim deviceHeight As Integer
-                        Dim info As String = DOR.Cells.Item("Extra").Value
+                        Dim imageWidth As Integer
+                        Dim imageHeight As Integer
+                        Dim info As String = row.Cells.Item("Extra").Value
 
                         ' Extra holds "width,height", for example "320,240".
-                        deviceWidth = info.Substring(0, info.IndexOf(","))
-                        deviceHeight = info.Substring(info.IndexOf(",") + 1)
+                        imageWidth = info.Substring(0, info.IndexOf(","))
+                        imageHeight = info.Substring(info.IndexOf(",") + 1)
 
-                        pageData(cursor + 8) = (deviceWidth And &HFF00) >> 8
-                        pageData(cursor + 9) = deviceWidth And &HFF
-                        pageData(cursor + 10) = (deviceHeight And &HFF00) >> 8
-                        pageData(cursor + 11) = deviceHeight And &HFF
+                        pageData(cursor + 8) = (imageWidth And &HFF00) >> 8
+                        pageData(cursor + 9) = imageWidth And &HFF
+                        pageData(cursor + 10) = (imageHeight And &HFF00) >> 8
+                        pageData(cursor + 11) = imageHeight And &HFF
                 End Select
 
                 ' Each entry takes 32 bytes, so the table holds at most 256 files.
@@ -208,12 +208,12 @@ Partial Public Class Form1
                 File.WriteLine(mybase64)
             Next
 
-            For Each DOR In gvFileList.Rows
-                FileName = DOR.Cells.Item("ID").Value
+            For Each row In gvFileList.Rows
+                FileName = row.Cells.Item("ID").Value
                 While FileName.Length < 16
                     FileName = "0" + FileName
                 End While
-                Select Case CInt(DOR.Cells.Item("TypeNum").Value)
+                Select Case CInt(row.Cells.Item("TypeNum").Value)
                     Case FILETYPE_Binary
                         FileName += ".bin"
                     Case FILETYPE_Text
@@ -225,7 +225,7 @@ Partial Public Class Form1
                     Case FILETYPE_Image_Mono_for_TFT, FILETYPE_Image_Mono
                         FileName += ".mono"
                     Case 32 To 47
-                        FileName += ".c" + (CInt(DOR.Cells.Item("TypeNum").Value) - 31).ToString("00")
+                        FileName += ".c" + (CInt(row.Cells.Item("TypeNum").Value) - 31).ToString("00")
                 End Select
 
                 OutFilePath = tempPath + "\" + FileName
