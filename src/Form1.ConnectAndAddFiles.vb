@@ -58,7 +58,7 @@ Partial Public Class Form1
     Private Sub COMport_DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles COMport.DataReceived
 
         Do
-            buffer = New String(buffer) + New String(COMport.ReadExisting().ToCharArray)
+            buffer = New String(buffer) + COMport.ReadExisting()
         Loop While COMport.BytesToRead > 0
 
     End Sub
@@ -288,7 +288,6 @@ Partial Public Class Form1
     Private Sub btAddBinary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAddBinary.Click
 
         Dim tempName As String = ""
-        Dim i As Integer
         Dim FileSize As Long = 0
         Dim newRow() As String
         Dim pages As Integer = 0
@@ -327,7 +326,6 @@ Partial Public Class Form1
     Private Sub btAddText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAddText.Click
 
         Dim tempName As String = ""
-        Dim i As Integer
         Dim FileSize As Long = 0
         Dim newRow() As String
         Dim pages As Integer = 0
@@ -415,7 +413,6 @@ Partial Public Class Form1
             Next
             FileReader.Close()
 
-            tempName = gvFileList.RowCount.ToString
             ' Whole pages for the count, the offset/length table and the strings, rounded up.
             pages = Math.Ceiling(((linesfound * 2) * 2 + 2 + currentdatasize) / FlashPageSize)
             If pages <= (TargetDevice.Pages - (usedPages + ReservedPages)) Then

@@ -7,10 +7,6 @@ Partial Public Class Form1
     Private Const ReservedPages As Integer = 32
     Private Const ProgTitle As String = "FlashUploader v1.0 - "
 
-    '====================
-    ' VAR
-    '====================
-
 
     ''' <summary>
     ''' Converts a picture to one bit per pixel, writes it to the working folder under the next row
@@ -261,8 +257,7 @@ Partial Public Class Form1
         If dialogOpen.ShowDialog = Windows.Forms.DialogResult.OK Then
 
             ' Get filesize in byte
-            Dim fi As New IO.FileInfo(dialogOpen.FileName)
-            FileSize = fi.Length
+            FileSize = New IO.FileInfo(dialogOpen.FileName).Length
 
             ' Calculate page need
             PageCount = Math.Ceiling(FileSize / FlashPageSize)

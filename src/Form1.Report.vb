@@ -351,14 +351,11 @@ Partial Public Class Form1
 
         If GenerateDialog.cbIncludeImages.Checked Then
             Dim hasFiles As Boolean = False
-            ' fRow is counted for each type but is not used to place the images.
-            Dim fRow As Integer = 0
             Dim fCol As Integer = 0
             Dim iPos As Integer = 0
             For Each fullListRow In gvFileList.Rows
                 If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_RGB Then
                     hasFiles = True
-                    fRow += 1
                 End If
             Next
 
@@ -475,13 +472,11 @@ Partial Public Class Form1
             End If
 
             hasFiles = False
-            fRow = 0
             fCol = 0
 
             For Each fullListRow In gvFileList.Rows
                 If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_Mono_for_TFT Then
                     hasFiles = True
-                    fRow += 1
                 End If
             Next
 
@@ -553,7 +548,7 @@ Partial Public Class Form1
                         ' 1, and row 1 starts at bit 5 of byte 1.
                         For y As Integer = 0 To fHeight - 1
                             For x As Integer = 0 To fWidth - 1
-                                If (tempMonoByte And (CInt(1) << iPos)) = 0 Then
+                                If (tempMonoByte And (1 << iPos)) = 0 Then
                                     tBMP.SetPixel(x, y, System.Drawing.Color.White)
                                 Else
                                     tBMP.SetPixel(x, y, System.Drawing.Color.Black)
@@ -596,13 +591,11 @@ Partial Public Class Form1
             End If
 
             hasFiles = False
-            fRow = 0
             fCol = 0
 
             For Each fullListRow In gvFileList.Rows
                 If CInt(fullListRow.Cells("TypeNum").Value) = FILETYPE_Image_Mono Then
                     hasFiles = True
-                    fRow += 1
                 End If
             Next
 
@@ -669,7 +662,7 @@ Partial Public Class Form1
                             For x As Integer = 0 To fWidth - 1
                                 tempMonoByte = pMono.ReadByte()
                                 For iPos = 0 To 7
-                                    If (tempMonoByte And (CInt(1) << iPos)) = 0 Then
+                                    If (tempMonoByte And (1 << iPos)) = 0 Then
                                         tBMP.SetPixel(x, y + iPos, System.Drawing.Color.White)
                                     Else
                                         tBMP.SetPixel(x, y + iPos, System.Drawing.Color.Black)
@@ -685,7 +678,7 @@ Partial Public Class Form1
                             For x As Integer = 0 To fWidth - 1
                                 tempMonoByte = pMono.ReadByte()
                                 For iPos = 0 To (fHeight Mod 8) - 1
-                                    If (tempMonoByte And (CInt(1) << iPos)) = 0 Then
+                                    If (tempMonoByte And (1 << iPos)) = 0 Then
                                         tBMP.SetPixel(x, CInt(Math.Floor((fHeight / 8)) * 8) + iPos, System.Drawing.Color.White)
                                     Else
                                         tBMP.SetPixel(x, CInt(Math.Floor((fHeight / 8)) * 8) + iPos, System.Drawing.Color.Black)

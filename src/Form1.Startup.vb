@@ -48,7 +48,7 @@ Partial Public Class Form1
         cbDevices.Items.Clear()
         ' cbDevices is filled in arrChips order, so a combo index is also an arrChips index.
         For a As Integer = 0 To arrChips.Count - 1
-            chip = CType(arrChips(a), sChip)
+            chip = arrChips(a)
             cbDevices.Items.Add(chip.Model)
         Next
 

@@ -12,7 +12,6 @@ Partial Public Class Form1
             ' final page. With files of 3 and 5 pages the total is 39.
             progTotalPages = ReservedPages - 1
 
-            'Tagheader generation here
             Dim tagHeaders(8192) As Byte
             ' Header bytes left unwritten, including byte 3 of every entry, stay 0xFF.
             For i As Integer = 0 To 8192 - 1 Step 1
@@ -64,8 +63,7 @@ Partial Public Class Form1
                         strID = strID & ".c" & (CInt(row.Cells("TypeNum").Value) - 31).ToString("00")
                 End Select
                 'Page file size fields
-                Dim p As New IO.FileInfo(tempPath & "/" & strID)
-                Dim fileLength As Integer = p.Length()
+                Dim fileLength As Integer = New IO.FileInfo(tempPath & "/" & strID).Length
 
                 ' The file length is stored big-endian in bytes 4 to 7, so 1000 gives 00 00 03 E8.
                 tagHeaders(ptr + 4) = (fileLength And &HFF000000) >> 24
@@ -229,7 +227,6 @@ Partial Public Class Form1
                 While (bytesRead = FlashPageSize)
                     bytesRead = fs.Read(pageBuffer, 0, FlashPageSize)
 
-                    'Upload and verify pages here
                     If bytesRead <> 0 Then
                         totalBytes += bytesRead
 
@@ -293,7 +290,7 @@ Partial Public Class Form1
         uploadForm.lbUpload.Refresh()
         Application.DoEvents()
 
-        'Build tag header checksum
+        'Build page checksum
 
         Dim checksum As Long = 0
 

@@ -105,7 +105,6 @@ Partial Public Class Form1
         Dim pageData(8192) As Byte
         Dim page As Integer
         Dim FileName As String
-        Dim FI As FileInfo
         Dim OutFilePath As String
         Dim row As DataGridViewRow
         Dim cursor As Integer
@@ -156,8 +155,7 @@ Partial Public Class Form1
                         FileName += ".c" + (CInt(row.Cells.Item("TypeNum").Value) - 31).ToString("00")
                 End Select
 
-                FI = New FileInfo(tempPath + "/" + FileName)
-                FileSize = FI.Length
+                FileSize = New FileInfo(tempPath + "/" + FileName).Length
                 ' Bytes 4-7 hold the file size in bytes, big-endian. Byte 3 is left at 0xFF.
                 pageData(cursor + 4) = (FileSize And &HFF000000) >> 24
                 pageData(cursor + 5) = (FileSize And &HFF0000) >> 16
@@ -204,8 +202,7 @@ Partial Public Class Form1
                 For i = 0 To FlashPageSize - 1
                     pageBuffer(i) = pageData((i + (page * FlashPageSize)))
                 Next
-                Dim mybase64 As String = Convert.ToBase64String(pageBuffer, 0, FlashPageSize)
-                File.WriteLine(mybase64)
+                File.WriteLine(Convert.ToBase64String(pageBuffer, 0, FlashPageSize))
             Next
 
             For Each row In gvFileList.Rows
@@ -246,8 +243,7 @@ Partial Public Class Form1
                                 pageBuffer(X) = &HFF
                             Next
                         End If
-                        Dim mybase64 As String = Convert.ToBase64String(pageBuffer, 0, FlashPageSize)
-                        File.WriteLine(mybase64)
+                        File.WriteLine(Convert.ToBase64String(pageBuffer, 0, FlashPageSize))
                     End If
                 End While
                 FS.Close()
